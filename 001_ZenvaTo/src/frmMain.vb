@@ -2,7 +2,7 @@ Imports System.IO
 Imports System.Web
 Imports mshtml
 
-Partial Class frmMain
+Partial Public Class frmMain
 
 	Public Sub New()
 		MyBase.New()
