@@ -24,6 +24,9 @@ public partial class frmUninstall : System.Windows.Forms.Form
 		
 	}
 	
+	//Required by the Windows Form Designer
+	private System.ComponentModel.IContainer components = null;
+
 	//Form overrides dispose to clean up the component list.
 	protected override void Dispose(bool disposing)
 	{
@@ -52,8 +55,8 @@ private void frmUninstall_Load(System.Object sender, System.EventArgs e)
 	Process.Start("MsiExec.exe", "/x{181DFB36-62FC-459E-87C3-9F0A5D6A7AB1}");
 	
 	// Process.Start does not wait, so the form closes and Application.Run ends while MsiExec
-	// carries on alone.
-	Close();
+	// carries on alone. The close waits until Load has returned: Mono can't close a form inside it.
+	BeginInvoke(new MethodInvoker(Close));
 	
 
 }
