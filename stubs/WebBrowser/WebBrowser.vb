@@ -32,7 +32,8 @@ Namespace AxSHDocVw
         Public Event BeforeNavigate2(ByVal sender As Object, ByVal e As DWebBrowserEvents2_BeforeNavigate2Event)
         Public Event NavigateComplete2(ByVal sender As Object, ByVal e As DWebBrowserEvents2_NavigateComplete2Event)
 
-        Private _loading As Integer
+        Private _busy As Boolean
+        Private _navigation As Integer
         Private _document As HTMLDocument
 
         Public Sub New()
@@ -45,7 +46,7 @@ Namespace AxSHDocVw
         ' True from a Navigate until the loaded page's NavigateComplete2 handlers have run.
         Public ReadOnly Property Busy() As Boolean
             Get
-                Return _loading > 0
+                Return _busy
             End Get
         End Property
 
@@ -55,28 +56,33 @@ Namespace AxSHDocVw
             End Get
         End Property
 
-        ' Raises BeforeNavigate2, then loads on a worker thread and completes on the caller's thread.
+        ' Raises BeforeNavigate2, then loads on a worker thread and completes on the caller's
+        ' thread. As in a browser, a new navigation drops the one still loading.
         Public Sub Navigate(ByVal URL As String)
             RaiseEvent BeforeNavigate2(Me, New DWebBrowserEvents2_BeforeNavigate2Event(URL))
-            Interlocked.Increment(_loading)
+            _navigation += 1
+            _busy = True
+            Dim navigation As Integer = _navigation
             Dim context As SynchronizationContext = If(SynchronizationContext.Current, New SynchronizationContext())
-            ThreadPool.QueueUserWorkItem(Sub(state) context.Post(AddressOf Loaded, HTMLDocument.Load(URL, True)))
+            ThreadPool.QueueUserWorkItem(Sub(state) context.Post(Sub(page) Loaded(CType(page, HTMLDocument), navigation), HTMLDocument.Load(URL, True)))
         End Sub
 
         Public Sub Navigate2(ByVal URL As String)
             Navigate(URL)
         End Sub
 
-        Private Sub Loaded(ByVal page As Object)
+        Private Sub Loaded(ByVal page As HTMLDocument, ByVal navigation As Integer)
+            If navigation <> _navigation Then Return
             Try
-                _document = CType(page, HTMLDocument)
-                Text = Regex.Replace(WebUtility.HtmlDecode(Regex.Replace(_document.outerHTML, "<[^>]*>", "")), "\s*\n\s*", vbCrLf).Trim()
-                For Each frame As HTMLWindow2Class In _document.frameWindows
+                _document = page
+                Text = Regex.Replace(WebUtility.HtmlDecode(Regex.Replace(page.outerHTML, "<[^>]*>", "")), "\s*\n\s*", vbCrLf).Trim()
+                For Each frame As HTMLWindow2Class In page.frameWindows
                     RaiseEvent NavigateComplete2(Me, New DWebBrowserEvents2_NavigateComplete2Event(CType(frame.document, HTMLDocument).url))
                 Next
-                RaiseEvent NavigateComplete2(Me, New DWebBrowserEvents2_NavigateComplete2Event(_document.url))
+                RaiseEvent NavigateComplete2(Me, New DWebBrowserEvents2_NavigateComplete2Event(page.url))
             Finally
-                Interlocked.Decrement(_loading)
+                ' A handler may have started another navigation, which keeps the control busy.
+                _busy = navigation <> _navigation
             End Try
         End Sub
 
