@@ -1,0 +1,30 @@
+' Jobs 1 and 15: a second console in the same process, and the end of the Windows session.
+Imports System.Reflection
+
+Public Class EndOfSession
+
+    ' Job 1: a second frmMain, in a process whose first one holds the instance mutex, says so and
+    ' ends the process.
+    Public Sub SecondInstanceEnds()
+        Dim second As New ProcessStartInfo("mono", """" & Application.ExecutablePath & """ second")
+        second.UseShellExecute = False
+        second.RedirectStandardOutput = True
+        Dim run As Process = Process.Start(second)
+        Dim output As String = run.StandardOutput.ReadToEnd()
+        Check(run.WaitForExit(20000), "the process ends")
+        Check(output.Contains("One instance of ZenvaTo can be run at a time."), "the message")
+        Check(Not output.Contains("still running"), "it ends at once")
+    End Sub
+
+    ' Job 15: WM_ENDSESSION sends closewinapp and exits.
+    Public Sub EndOfSessionSendsCloseAndExits()
+        Start()
+        WaitFor(Function() Window.miOnline.Checked)
+        Dim sent As New List(Of String)
+        AddHandler Window.wbBack.BeforeNavigate2, Sub(sender, e) sent.Add(CStr(e.uRL))
+        Window.Invoke(Sub() GetType(frmMain).GetMethod("WndProc", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Window, {Message.Create(Window.Handle, 22, IntPtr.Zero, IntPtr.Zero)}))
+        Check(Exited(), "the program exits")
+        Equal(Server & "7/Winapp/1.0/wServer.asp?groupid=7&operatorid=42&action=closewinapp", sent.Single())
+    End Sub
+
+End Class
