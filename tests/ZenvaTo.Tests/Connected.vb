@@ -68,8 +68,9 @@ Public Class Connected
     Public Sub NewerVersionNavigates()
         Dim navigated As New List(Of String)
         AddHandler Window.wbBrowser.BeforeNavigate2, Sub(sender, e) navigated.Add(CStr(e.uRL))
-        Browse("old.html", Cmd("popuptype=versionwinapp&popupval1=0.9&popupval2=" & Server & "stale.html"))
-        WaitFor(Function() Not Window.wbBrowser.Busy AndAlso Window.Text.Length > 0)
+        Dim old As String = Browse("old.html", Cmd("popuptype=versionwinapp&popupval1=0.9&popupval2=" & Server & "stale.html"))
+        WaitFor(Function() Not Window.wbBrowser.Busy AndAlso CType(Window.wbBrowser.Document, mshtml.HTMLDocument).url = old)
+        ' A send would follow within tmrClose's 100 ms.
         Thread.Sleep(500)
         Browse("new.html", Cmd("popuptype=versionwinapp&popupval1=9.0&popupval2=" & Server & "download.html"))
         WaitFor(Function() navigated.Contains(Server & "download.html"))

@@ -66,10 +66,11 @@ Module Driver
         Return "<!--Popup:" & message & "Popup-->"
     End Function
 
-    Sub Browse(ByVal name As String, ByVal body As String)
+    Function Browse(ByVal name As String, ByVal body As String) As String
         Dim address As String = Page(name, body)
         Window.Invoke(Sub() Window.wbBrowser.Navigate(address))
-    End Sub
+        Return address
+    End Function
 
     ' The colour of the tray icon, as RRGGBB.
     Function TrayColour() As String
