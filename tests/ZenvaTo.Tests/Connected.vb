@@ -17,7 +17,7 @@ Public Class Connected
         Check(OnConsole(Function() Window.Visible AndAlso Window.niTrayIcon.Visible AndAlso Window.miOnline.Checked), "window, tray icon and Online checked")
         Equal(Window.Text, OnConsole(Function() Window.niTrayIcon.Text))
         Equal("2E9E4F", TrayColour())
-        Equal(Server & "source/winapp/1.0.0/", OnConsole(Function() CType(Window.wbBrowser.Document, mshtml.HTMLDocument).url))
+        Equal(Server & "source/winapp/1.0.0/", OnConsole(Function() Url(Window.wbBrowser)))
         AddHandler Window.wbBack.BeforeNavigate2, Sub(sender, e) _sentBack.Add(CStr(e.uRL))
     End Sub
 
@@ -48,7 +48,7 @@ Public Class Connected
         Equal("E0A020", TrayColour())
         Browse("logoff.html", Cmd("popuptype=logoff"))
         WaitFor(Function() Window.miOffline.Checked)
-        Equal(Server & "7/Winapp/1.0/wLogoff.asp?groupid=7&operatorid=42&action=logoff", OnConsole(Function() CType(Window.wbBrowser.Document, mshtml.HTMLDocument).url))
+        Equal(Server & "7/Winapp/1.0/wLogoff.asp?groupid=7&operatorid=42&action=logoff", OnConsole(Function() Url(Window.wbBrowser)))
         Equal("808080", TrayColour())
         LogIn()
     End Sub
@@ -69,7 +69,7 @@ Public Class Connected
         Dim navigated As New List(Of String)
         AddHandler Window.wbBrowser.BeforeNavigate2, Sub(sender, e) navigated.Add(CStr(e.uRL))
         Dim old As String = Browse("old.html", Cmd("popuptype=versionwinapp&popupval1=0.9&popupval2=" & Server & "stale.html"))
-        WaitFor(Function() Not Window.wbBrowser.Busy AndAlso CType(Window.wbBrowser.Document, mshtml.HTMLDocument).url = old)
+        WaitFor(Function() Not Window.wbBrowser.Busy AndAlso Url(Window.wbBrowser) = old)
         ' A send would follow within tmrClose's 100 ms.
         Thread.Sleep(500)
         Browse("new.html", Cmd("popuptype=versionwinapp&popupval1=9.0&popupval2=" & Server & "download.html"))
@@ -98,7 +98,7 @@ Public Class Connected
         Equal("E0A020", TrayColour())
         Equal(Server & "7/Winapp/1.0/wServer.asp?groupid=7&operatorid=42&status=2&action=status", _sentBack.Last())
         Click(Window.miOffline)
-        WaitFor(Function() Not Window.wbBack.Busy AndAlso CType(Window.wbBack.Document, mshtml.HTMLDocument).url.Contains("status=0"))
+        WaitFor(Function() Not Window.wbBack.Busy AndAlso Url(Window.wbBack).Contains("status=0"))
         Check(OnConsole(Function() Window.miOffline.Checked), "Offline")
         Click(Window.miOnline)
         Check(WaitMessage().StartsWith("To go back into online or away mode, you must log back in"), "the login is forgotten")

@@ -72,6 +72,11 @@ Module Driver
         Return address
     End Function
 
+    ' The address of the page the browser holds.
+    Function Url(ByVal browser As AxSHDocVw.AxWebBrowser) As String
+        Return CType(browser.Document, mshtml.HTMLDocument).url
+    End Function
+
     ' The colour of the tray icon, as RRGGBB.
     Function TrayColour() As String
         Return OnConsole(Function() (Window.niTrayIcon.Icon.ToBitmap().GetPixel(8, 8).ToArgb() And &HFFFFFF).ToString("X6"))

@@ -11,7 +11,7 @@ Public Class NoConnection
         File.WriteAllText(SettingsFile, "<Preference LaunchOnStartUp="""" ShowPopUps=""True""><Window X=""-1000"" Y=""60"" Width=""300"" Height=""200"" /><URL Login="""" /></Preference>")
         Start()
         WaitFor(Function() Window.wbBrowser.Document IsNot Nothing)
-        Equal(Application.StartupPath & "\NoConnection.html", OnConsole(Function() CType(Window.wbBrowser.Document, mshtml.HTMLDocument).url))
+        Equal(Application.StartupPath & "\NoConnection.html", OnConsole(Function() Url(Window.wbBrowser)))
         Check(OnConsole(Function() Window.wbBrowser.Text).Contains("There is no connection"), "the page's text is shown")
         Equal(New Size(300, 200), OnConsole(Function() Window.ClientSize))
         Equal(New Point(100 - Window.Width, 60), OnConsole(Function() Window.Location))
