@@ -109,6 +109,8 @@ Partial Public Class frmMain
 			_settings.Save()
 			'Get rid of the resource leaking instance object
 			_instance.Dispose()
+			'Take the icon out of the tray while the display is still there
+			niTrayIcon.Visible = False
 		End If
 	End Sub
 
