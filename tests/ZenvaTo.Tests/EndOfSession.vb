@@ -1,4 +1,5 @@
-' Jobs 1 and 15: a second console in the same process, and the end of the Windows session.
+' Jobs 1, 14 and 15: a second console in the same process, the console's own process ending on
+' closewinapp, and the end of the Windows session.
 Imports System.Reflection
 
 Public Class EndOfSession
@@ -25,6 +26,18 @@ Public Class EndOfSession
         Window.Invoke(Sub() GetType(frmMain).GetMethod("WndProc", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Window, {Message.Create(Window.Handle, 22, IntPtr.Zero, IntPtr.Zero)}))
         Check(Exited(), "the program exits")
         Equal(Server & "7/Winapp/1.0/wServer.asp?groupid=7&operatorid=42&action=closewinapp", sent.Single())
+    End Sub
+
+    ' Job 14 as a user runs it: ZenvaTo.exe in a process of its own, with a window open besides
+    ' its own, ends by itself on the server's closewinapp.
+    Public Sub ClosewinappEndsTheProcess()
+        Dim login As String = Page("exit.html", Cmd("popuptype=newwindow&popupval1=" & Page("chat.html", "Chat") & "&popupval2=chat&popupval3=300&popupval4=200") & Cmd("popuptype=closewinapp"))
+        File.WriteAllText(SettingsFile, "<Preference LaunchOnStartUp=""False"" ShowPopUps=""False""><Window X=""10"" Y=""10"" Width=""400"" Height=""300"" /><URL Login=""" & login & """ /></Preference>")
+        Dim console As Process = Process.Start("mono", """" & Path.Combine(Application.StartupPath, "ZenvaTo.exe") & """")
+        Dim ended As Boolean = console.WaitForExit(20000)
+        If Not ended Then console.Kill()
+        Check(ended, "the process ends by itself")
+        Equal(0, console.ExitCode)
     End Sub
 
 End Class
