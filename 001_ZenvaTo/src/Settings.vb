@@ -36,7 +36,7 @@ Public Class Settings
 
     Private _launchOnStartup As Boolean
     Private _showPopUps As Boolean
-    Private _window As WindowSettings
+    Private _window As New WindowSettings(0, 0, 450, 340)
     Private _login As String
     Private _modified As Boolean
 #End Region
@@ -56,9 +56,9 @@ Public Class Settings
             Return _launchOnStartup
         End Get
         Set(ByVal Value As Boolean)
+            Dim LauchOnStartupKey As RegistryKey = Nothing
             Try
 
-                Dim LauchOnStartupKey As RegistryKey
                 ' CreateSubKey opens or creates the machine-wide Run key; without write rights
                 ' to LocalMachine it throws and the catch below handles it.
                 LauchOnStartupKey = Registry.LocalMachine. _
@@ -85,6 +85,8 @@ Public Class Settings
                     _modified = True
                     _launchOnStartup = Value
                 End If
+            Finally
+                If Not LauchOnStartupKey Is Nothing Then LauchOnStartupKey.Close()
             End Try
         End Set
     End Property
@@ -147,7 +149,7 @@ Public Class Settings
                 fs.Close()
 
                 ' On first run the fields still hold their defaults, so the file is written
-                ' with "False", a zero size and position, and an empty login.
+                ' with "False", the default size at position 0,0, and an empty login.
                 CreateStructure()
 
             Catch ex As IOException
