@@ -310,17 +310,17 @@ Partial Public Class frmMain
 		Dim i As Integer
 		Dim sdoc As HTMLDocument
 
-		Try
-			For i = 0 To CType(doc.frames, IHTMLFramesCollection2).length - 1
+		For i = 0 To CType(doc.frames, IHTMLFramesCollection2).length - 1
+			Try
 				je = CType(CType(doc.frames, IHTMLFramesCollection2).item(CObj(i)), HTMLWindow2Class)
 				sdoc = CType(je.document, HTMLDocument)
 				If sdoc.url = URL Then
 					Return sdoc
 				End If
-			Next i
-		Catch ex As Exception
-			ex = ex
-		End Try
+			Catch ex As Exception
+				ex = ex
+			End Try
+		Next i
 		Return Nothing
 	End Function
 
@@ -370,7 +370,7 @@ Partial Public Class frmMain
 				_browsers.Browse(message.Value1String, message.Value2String, message.Value3Integer, message.Value4Integer)
 
 			Case PopupType.Version
-				If message.Value1String > Application.ProductVersion Then
+				If New Version(message.Value1String) > New Version(Application.ProductVersion) Then
 					_response = message.Value2String
 					If wbBrowser.Busy Then
 						tmrClose.Start()
