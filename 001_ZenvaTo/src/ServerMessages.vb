@@ -127,9 +127,7 @@ Public Class ServerMessages
             Do While Not Str1 = String.Empty
                 'get name=value&
                 Index = Str1.IndexOf("&")
-                ' An "&" in the last position is not treated as a separator: "a=1&b=2&" gives
-                ' a="1" and b="2&".
-                If Index > -1 And Index < Str1.Length - 1 Then
+                If Index > -1 Then
                     Str2 = Str1.Substring(0, Index)
                     Str1 = Str1.Substring(Index + 1)
                 Else

@@ -108,8 +108,8 @@ Partial Public Class frmPopup
     End Sub
 
     Public Sub ClosePopup()
-        ' Each call flips the direction; a second call makes it grow again.
-        _increment = -_increment
+        ' Always shrinks, so a second call while closing keeps it closing.
+        _increment = -Math.Abs(_increment)
         tmShow.Start()
     End Sub
 
