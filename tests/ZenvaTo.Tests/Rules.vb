@@ -18,26 +18,28 @@ Public Class Rules
         Equal(UserState.Offline, message.Value1State)
     End Sub
 
-    ' A trailing & stays in the last value; a repeated name, a type of another case or no type
-    ' make the message Unknown.
+    ' A trailing & ends the last value; a repeated name, a type of another case or no type make
+    ' the message Unknown.
     Public Sub ParseMarksBadMessagesUnknown()
         Dim message As New ServerMessages()
         message.Parse("popuptype=newvisitor&popupval1=Ann&")
         Equal(PopupType.NewVisitor, message.Type)
-        Equal("Ann&", message.Value1String)
+        Equal("Ann", message.Value1String)
         For Each bad As String In {"popuptype=status&popuptype=logoff", "popuptype=Status", "popupval1=2"}
             message.Parse(bad)
             Equal(PopupType.Unknown, message.Type)
         Next
     End Sub
 
-    ' First run: Load writes Settings.xml, and an empty login falls back to the default URL.
+    ' First run: Load writes Settings.xml with the default window size, and an empty login falls
+    ' back to the default URL.
     Public Sub SettingsFirstRunWritesTheFile()
         File.Delete(SettingsFile)
         Dim settings As New Settings()
         settings.Load()
         Check(File.ReadAllText(SettingsFile).StartsWith("<Preference LaunchOnStartUp=""False"" ShowPopUps=""False"">"), "the file is written")
         Equal("http://chatserver.example/source/winapp/1.0.0/", settings.Login)
+        Equal(New Size(450, 340), settings.Window.Size)
     End Sub
 
     ' Empty attributes load the defaults; what is changed is saved and loads again.
