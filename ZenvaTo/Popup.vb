@@ -16,7 +16,7 @@ Public Class Popup
     Public Sub New()
         ' One slot per 74 pixels of working-area height, plus one. For example, a 1040-pixel
         ' working area gives 1040 \ 74 + 1 = 15 slots.
-        _popupArray = Array.CreateInstance(GetType(frmPopup), (Screen.PrimaryScreen.WorkingArea.Height \ 74) + 1)
+        _popupArray = Array.CreateInstance(GetType(frmPopup), (Screen.PrimaryScreen.WorkingArea.Height \ frmPopup.PopupHeight) + 1)
     End Sub
 
 #End Region

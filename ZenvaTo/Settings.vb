@@ -36,7 +36,7 @@ Public Class Settings
 
     Private _launchOnStartup As Boolean
     Private _showPopUps As Boolean
-    Private _window As New WindowSettings(0, 0, 450, 340)
+    Private _window As New WindowSettings(Defaults.Window.Left, Defaults.Window.Top, Defaults.Window.Width, Defaults.Window.Height)
     Private _login As String
     Private _modified As Boolean
 #End Region
@@ -278,12 +278,12 @@ Public Class Settings
         Dim xmlAttributes As XmlAttributeCollection
         xmlAttributes = xmlRoot.SelectSingleNode("Window").Attributes
 
-        Dim WindowX As Integer = 0
-        Dim WindowY As Integer = 0
+        Dim WindowX As Integer = Defaults.Window.Left
+        Dim WindowY As Integer = Defaults.Window.Top
         ' These defaults apply only to present but empty attributes; a file holding "0" loads
         ' a 0 by 0 window.
-        Dim WindowW As Integer = 450
-        Dim WindowH As Integer = 340
+        Dim WindowW As Integer = Defaults.Window.Width
+        Dim WindowH As Integer = Defaults.Window.Height
 
         If xmlAttributes.GetNamedItem("X").Value <> "" Then _
             WindowX = Integer.Parse(xmlAttributes.GetNamedItem("X").Value)

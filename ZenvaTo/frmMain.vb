@@ -197,11 +197,11 @@ Partial Public Class frmMain
 		Dim moved As Boolean = False
 
 		'Left edge is not 100 pixels onto the screen
-		If Me.Left + Me.Width < 100 Then
-			If Me.Width < 100 Then
-				Me.Width = 100
+		If Me.Left + Me.Width < Defaults.Window.MinWidth Then
+			If Me.Width < Defaults.Window.MinWidth Then
+				Me.Width = Defaults.Window.MinWidth
 			End If
-			Me.Left = 100 - Me.Width
+			Me.Left = Defaults.Window.MinWidth - Me.Width
 			moved = True
 		End If
 		'Top edge is higher than the screens acceptable area
@@ -209,12 +209,12 @@ Partial Public Class frmMain
 			Me.Top = Screen.PrimaryScreen.WorkingArea.Top
 			moved = True
 		End If
-		If Me.Left > Screen.PrimaryScreen.WorkingArea.Right - 100 Then
-			Me.Left = Screen.PrimaryScreen.WorkingArea.Right - 100
+		If Me.Left > Screen.PrimaryScreen.WorkingArea.Right - Defaults.Window.MinWidth Then
+			Me.Left = Screen.PrimaryScreen.WorkingArea.Right - Defaults.Window.MinWidth
 			moved = True
 		End If
-		If Me.Top > Screen.PrimaryScreen.WorkingArea.Bottom - 100 Then
-			Me.Top = Screen.PrimaryScreen.WorkingArea.Bottom - 100
+		If Me.Top > Screen.PrimaryScreen.WorkingArea.Bottom - Defaults.Window.MinHeight Then
+			Me.Top = Screen.PrimaryScreen.WorkingArea.Bottom - Defaults.Window.MinHeight
 			moved = True
 		End If
 
