@@ -20,8 +20,7 @@ Public Class frmBrowser
     ''' The title is read again after every navigation, so the caption follows the page shown.
     ''' </summary>
     Private Sub wbBrowser_NavigateComplete2(ByVal sender As Object, ByVal e As AxSHDocVw.DWebBrowserEvents2_NavigateComplete2Event) Handles wbBrowser.NavigateComplete2
-        Dim _doc As HTMLDocument = CType(Me.wbBrowser.Document, HTMLDocument)
-        Me.Text = CType(_doc, DispHTMLDocument).title
+        Me.Text = CType(Me.wbBrowser.Document, HTMLDocument).title
     End Sub
 
     Private Sub wbBrowser_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles wbBrowser.Resize

@@ -97,10 +97,6 @@ End Namespace
 
 Namespace mshtml
 
-    Public Interface DispHTMLDocument
-        ReadOnly Property title() As String
-    End Interface
-
     Public Interface IHTMLElement
         ReadOnly Property outerHTML() As String
     End Interface
@@ -131,7 +127,7 @@ Namespace mshtml
     ' A loaded page. Its text is the document element's outerHTML, and it serves as its own
     ' document element, body and frames collection.
     Public Class HTMLDocument
-        Implements DispHTMLDocument, IHTMLElement, IHTMLBodyElement, IHTMLFramesCollection2
+        Implements IHTMLElement, IHTMLBodyElement, IHTMLFramesCollection2
 
         Private ReadOnly _url As String
         Private ReadOnly _html As String
@@ -194,7 +190,7 @@ Namespace mshtml
             End Get
         End Property
 
-        Public ReadOnly Property title() As String Implements DispHTMLDocument.title
+        Public ReadOnly Property title() As String
             Get
                 Return Regex.Match(_html, "<title>(.*?)</title>", RegexOptions.IgnoreCase Or RegexOptions.Singleline).Groups(1).Value.Trim()
             End Get
