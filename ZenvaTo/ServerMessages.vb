@@ -113,37 +113,37 @@ Public Class ServerMessages
             ' Cleared first so pairs from the previous message don't carry over.
             _paramTable.Clear()
             Dim Index As Integer
-            Dim Str1 As String = String.Empty
-            Dim Str2 As String
+            Dim Rest As String = String.Empty
+            Dim Pair As String
 
             'first get everything after ?
             Index = URL.IndexOf("?")
             If Index > -1 Then
-                Str1 = URL.Substring(Index + 1)
+                Rest = URL.Substring(Index + 1)
             Else
-                Str1 = URL
+                Rest = URL
             End If
 
-            Do While Not Str1 = String.Empty
+            Do While Not Rest = String.Empty
                 'get name=value&
-                Index = Str1.IndexOf("&")
+                Index = Rest.IndexOf("&")
                 If Index > -1 Then
-                    Str2 = Str1.Substring(0, Index)
-                    Str1 = Str1.Substring(Index + 1)
+                    Pair = Rest.Substring(0, Index)
+                    Rest = Rest.Substring(Index + 1)
                 Else
-                    Str2 = Str1
-                    Str1 = String.Empty
+                    Pair = Rest
+                    Rest = String.Empty
                 End If
 
                 'get Name
-                Index = Str2.IndexOf("=")
+                Index = Pair.IndexOf("=")
                 If Index = -1 Then
-                    _paramTable.Add(HttpUtility.UrlDecode(Str2.Substring(0)).Trim, String.Empty)
+                    _paramTable.Add(HttpUtility.UrlDecode(Pair.Substring(0)).Trim, String.Empty)
                 Else
                     ' Names and values are decoded and then trimmed. Hashtable.Add throws on a
                     ' repeated name; the catch then marks the message Unknown and keeps the
                     ' pairs parsed so far.
-                    _paramTable.Add(HttpUtility.UrlDecode(Str2.Substring(0, Index)).Trim, HttpUtility.UrlDecode(Str2.Substring(Index + 1)).Trim)
+                    _paramTable.Add(HttpUtility.UrlDecode(Pair.Substring(0, Index)).Trim, HttpUtility.UrlDecode(Pair.Substring(Index + 1)).Trim)
                 End If
 
             Loop

@@ -306,14 +306,14 @@ Partial Public Class frmMain
 
 #Region "document functions"
 	Private Function FindFrame(ByVal URL As String, ByRef doc As HTMLDocument) As HTMLDocument
-		Dim je As HTMLWindow2Class
+		Dim frameWindow As HTMLWindow2Class
 		Dim i As Integer
 		Dim sdoc As HTMLDocument
 
 		For i = 0 To CType(doc.frames, IHTMLFramesCollection2).length - 1
 			Try
-				je = CType(CType(doc.frames, IHTMLFramesCollection2).item(CObj(i)), HTMLWindow2Class)
-				sdoc = CType(je.document, HTMLDocument)
+				frameWindow = CType(CType(doc.frames, IHTMLFramesCollection2).item(CObj(i)), HTMLWindow2Class)
+				sdoc = CType(frameWindow.document, HTMLDocument)
 				If sdoc.url = URL Then
 					Return sdoc
 				End If
