@@ -1,4 +1,4 @@
-// Job 16: the uninstaller, started as the README starts it (the MsiExec stand-in on PATH), starts
+// The uninstaller, started as the README starts it (the MsiExec stand-in on PATH), starts
 // MsiExec with the product's code, closes its form and ends by itself.
 using System;
 using System.Diagnostics;

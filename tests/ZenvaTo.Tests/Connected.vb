@@ -1,5 +1,5 @@
-' The console started with the chat server stand-in, as the README starts it: jobs 1 to 14 in turn
-' on one frmMain.
+' The console started with the chat server stand-in, as the README starts it: the tests run in
+' turn on one frmMain.
 Imports System.Reflection
 Imports Microsoft.Win32
 
@@ -7,7 +7,7 @@ Public Class Connected
 
     Private ReadOnly _sentBack As New List(Of String)
 
-    ' Jobs 1 to 4: a first start shows the window and tray icon, writes Settings.xml, loads the
+    ' A first start shows the window and tray icon, writes Settings.xml, loads the
     ' login URL, and the operator page's logininfo puts the console Online.
     Public Sub StartsAndLogsIn()
         File.Delete(SettingsFile)
@@ -21,7 +21,7 @@ Public Class Connected
         AddHandler Window.wbBack.BeforeNavigate2, Sub(sender, e) _sentBack.Add(CStr(e.uRL))
     End Sub
 
-    ' Jobs 5, 6 and 12: no popup while Show PopUps is off; once it is on, visitor popups stack at
+    ' No popup while Show PopUps is off; once it is on, visitor popups stack at
     ' the bottom right and close after 5 s, while the call popup stays until incomingdone.
     Public Sub PopupsFollowTheServer()
         Browse("off.html", Cmd("popuptype=newvisitor&popupval1=Ann&popupval2=/shop.html") & Cmd("popuptype=resizewindow&popupval1=600&popupval2=400"))
@@ -40,7 +40,7 @@ Public Class Connected
         WaitFor(Function() Popups().Length = 0)
     End Sub
 
-    ' Job 7: status from the server sets the state; logoff sends wLogoff.asp, whose reply puts
+    ' Status from the server sets the state; logoff sends wLogoff.asp, whose reply puts
     ' the console Offline.
     Public Sub ServerSetsTheState()
         Browse("away.html", Cmd("popuptype=status&popupval1=2"))
@@ -53,7 +53,7 @@ Public Class Connected
         LogIn()
     End Sub
 
-    ' Job 8: resizewindow sizes the window; newwindow opens one window per name, captioned with
+    ' resizewindow sizes the window; newwindow opens one window per name, captioned with
     ' its page's title.
     Public Sub ServerOpensWindows()
         Dim open As String = Cmd("popuptype=newwindow&popupval1=" & Page("chat.html", "Chat with Ann") & "&popupval2=chat&popupval3=300&popupval4=200")
@@ -63,7 +63,7 @@ Public Class Connected
         Window.Invoke(Sub() chat.Close())
     End Sub
 
-    ' Job 9: a newer version than the console's sends the browser to the given address; an older
+    ' A newer version than the console's sends the browser to the given address; an older
     ' one does nothing.
     Public Sub NewerVersionNavigates()
         Dim navigated As New List(Of String)
@@ -77,7 +77,7 @@ Public Class Connected
         Check(Not navigated.Contains(Server & "stale.html"), "an older version does nothing")
     End Sub
 
-    ' Job 10: a command reaches DoCommand from a frame, from a navigated URL and from the hidden
+    ' A command reaches DoCommand from a frame, from a navigated URL and from the hidden
     ' back browser.
     Public Sub CommandsAreFoundAnywhere()
         Page("frame.html", Cmd("popuptype=resizewindow&popupval1=510&popupval2=390"))
@@ -90,7 +90,7 @@ Public Class Connected
         WaitFor(Function() Window.Size = New Size(530, 410))
     End Sub
 
-    ' Job 11: logged in, the tray's Away and Offline send status=N and the state follows; the
+    ' Logged in, the tray's Away and Offline send status=N and the state follows; the
     ' server's reply to Offline forgets the login, so Online then asks to log back in.
     Public Sub TrayChangesTheState()
         Click(Window.miAway)
@@ -106,7 +106,7 @@ Public Class Connected
         LogIn()
     End Sub
 
-    ' Job 12: Launch on Startup writes, then deletes, the ZenvaTo value of the Run key.
+    ' Launch on Startup writes, then deletes, the ZenvaTo value of the Run key.
     Public Sub LaunchOnStartupSetsTheRunKey()
         Const run As String = "HKEY_LOCAL_MACHINE\SOFTWARE\Microsoft\Windows\CurrentVersion\Run"
         Click(Window.miLaunchOnStartup)
@@ -117,13 +117,13 @@ Public Class Connected
         Equal(Nothing, Registry.GetValue(run, "ZenvaTo", Nothing))
     End Sub
 
-    ' Job 13: ZenvaTo Help opens a window captioned with the help page's title.
+    ' ZenvaTo Help opens a window captioned with the help page's title.
     Public Sub HelpOpensTheHelpPage()
         Click(Window.miHelp)
         WaitFor(Function() Application.OpenForms.OfType(Of frmBrowser).Any(Function(b) b.Text = "ZenvaTo Help"))
     End Sub
 
-    ' Job 14: the close button only hides the window and a tray double-click shows it again;
+    ' The close button only hides the window and a tray double-click shows it again;
     ' Exit, logged in, sends closewinapp and exits on the server's reply, saving the settings.
     Public Sub ExitWaitsForTheServer()
         Window.Invoke(Sub() Window.Close())

@@ -1,10 +1,10 @@
-' Jobs 1, 14 and 15: a second console in the same process, the console's own process ending on
+' A second console in the same process, the console's own process ending on
 ' closewinapp, and the end of the Windows session.
 Imports System.Reflection
 
 Public Class EndOfSession
 
-    ' Job 1: a second frmMain, in a process whose first one holds the instance mutex, says so and
+    ' A second frmMain, in a process whose first one holds the instance mutex, says so and
     ' ends the process.
     Public Sub SecondInstanceEnds()
         Dim second As New ProcessStartInfo("mono", """" & Application.ExecutablePath & """ second")
@@ -17,7 +17,7 @@ Public Class EndOfSession
         Check(Not output.Contains("still running"), "it ends at once")
     End Sub
 
-    ' Job 15: WM_ENDSESSION sends closewinapp and exits.
+    ' WM_ENDSESSION sends closewinapp and exits.
     Public Sub EndOfSessionSendsCloseAndExits()
         Start()
         WaitFor(Function() Window.miOnline.Checked)
@@ -28,7 +28,7 @@ Public Class EndOfSession
         Equal(Server & "7/Winapp/1.0/wServer.asp?groupid=7&operatorid=42&action=closewinapp", sent.Single())
     End Sub
 
-    ' Job 14 as a user runs it: ZenvaTo.exe in a process of its own, with a window open besides
+    ' Exit as a user runs it: ZenvaTo.exe in a process of its own, with a window open besides
     ' its own, ends by itself on the server's closewinapp.
     Public Sub ClosewinappEndsTheProcess()
         Dim login As String = Page("exit.html", Cmd("popuptype=newwindow&popupval1=" & Page("chat.html", "Chat") & "&popupval2=chat&popupval3=300&popupval4=200") & Cmd("popuptype=closewinapp"))

@@ -1,10 +1,10 @@
-' The console started with no connection and saved settings: jobs 2, 3, 11 and 14 when not
-' logged in.
+' The console started with no connection and saved settings: the window, the
+' tray and Exit when not logged in.
 Imports System.Net
 
 Public Class NoConnection
 
-    ' Jobs 2 and 3: the saved window is loaded and kept on screen by IsSmall, and with no
+    ' The saved window is loaded and kept on screen by IsSmall, and with no
     ' connection the NoConnection.html page is shown.
     Public Sub StartsOnTheNoConnectionPage()
         WebRequest.DefaultWebProxy = New WebProxy("127.0.0.1", 9)
@@ -18,14 +18,14 @@ Public Class NoConnection
         Check(OnConsole(Function() Window.miShowPopUps.Checked AndAlso Window.miOffline.Checked), "Show PopUps loaded, Offline")
     End Sub
 
-    ' Job 11: not logged in, the tray's state items only say so.
+    ' Not logged in, the tray's state items only say so.
     Public Sub TrayStateNeedsALogin()
         Click(Window.miAway)
         Check(WaitMessage().StartsWith("To go back into online or away mode, you must log back in"), "the message")
         Check(OnConsole(Function() Window.miOffline.Checked AndAlso Not Window.miAway.Checked), "still Offline")
     End Sub
 
-    ' Jobs 2 and 14: a move is recorded, and Exit, not logged in, exits and saves it.
+    ' A move is recorded, and Exit, not logged in, exits and saves it.
     Public Sub ExitSavesTheMovedWindow()
         Window.Invoke(Sub() Window.Location = New Point(150, 120))
         Click(Window.miExit)

@@ -1,5 +1,5 @@
-' The rules the jobs rest on: server messages, Settings.xml, one browser window per name, and the
-' popups' slots with one call popup at a time.
+' The rules the console rests on: server messages, Settings.xml, one browser window per name, and
+' the popups' slots with one call popup at a time.
 Public Class Rules
 
     ' Names and values are decoded and trimmed; a missing name or a value of the wrong kind reads
