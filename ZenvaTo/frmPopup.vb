@@ -95,7 +95,6 @@ Partial Public Class frmPopup
     End Sub
 
     Public Sub Popup()
-        _increment = _increment
         Me.Height = _increment
         Me.Left = Screen.PrimaryScreen.WorkingArea.Width - Me.Width
         ' _myTop is the bottom edge; each Index step raises it by PopupHeight so popups stack.
